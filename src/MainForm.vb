@@ -151,6 +151,9 @@ Public Class MainForm
     }
 
         recetas.Add(nuevaReceta)
+        ' The fields belong to the new recipe, so the stored index is reset as when deleting. The
+        ' selection change below must not write them into the recipe selected before.
+        recetaSeleccionadaAnterior = -1
         GuardarRecetas(rutaJson, recetas)
         ' This re-reads the file just written, so recetas becomes a freshly deserialized list.
         CargarRecetas()
@@ -165,6 +168,8 @@ Public Class MainForm
         txtRaciones.Value = 0
         lstIngredientes.Items.Clear()
         lstPasos.Items.Clear()
+        ' The cleared fields belong to no recipe, so the next selection change writes nothing back.
+        recetaSeleccionadaAnterior = -1
     End Sub
 
     Private Sub btnEliminarReceta_Click(sender As Object, e As EventArgs) Handles btnEliminarReceta.Click

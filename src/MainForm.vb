@@ -64,9 +64,9 @@ Public Class MainForm
         If indice >= 0 AndAlso indice < recetas.Count Then
             Dim receta = recetas(indice)
             txtNombre.Text = receta.nombre
-            txtTiempo.Text = receta.tiempo
-            txtDificultad.Text = receta.dificultad
-            txtRaciones.Text = receta.raciones
+            txtTiempo.Value = receta.tiempo
+            txtDificultad.Value = receta.dificultad
+            txtRaciones.Value = receta.raciones
 
             lstIngredientes.Items.Clear()
             For Each ing In receta.ingredientes

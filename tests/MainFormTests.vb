@@ -117,6 +117,24 @@ Public Class MainFormTests
         Assert.Equal({"Batir", "Freír"}, primera.pasos)
     End Sub
 
+    <Fact>
+    Public Sub LasFlechasCuentanDesdeLaRecetaSeleccionadaYAnadirLasDejaACero()
+        Abrir(Nueva("Tortilla", "huevos", "Batir"), Nueva("Gazpacho", "tomate", "Triturar"))
+        Dim lista = Campo(Of ListBox)("lstRecetas")
+        lista.SelectedIndex = 0
+        Campo(Of NumericUpDown)("txtDificultad").UpButton()
+        Campo(Of NumericUpDown)("txtRaciones").UpButton()
+        lista.SelectedIndex = 1
+        Assert.Equal(4, Guardadas()(0).dificultad)
+        Assert.Equal(5, Guardadas()(0).raciones)
+
+        Campo(Of TextBox)("txtNombre").Text = "Tercera"
+        Pulsar("btnAnadir")
+        For Each numero In {"txtTiempo", "txtDificultad", "txtRaciones"}
+            Assert.Equal(0D, CDec(Campo(Of NumericUpDown)(numero).Text))
+        Next
+    End Sub
+
     <Theory>
     <InlineData("txtNuevoIngrediente", "btnAgregarIngrediente", "btnEliminarIngrediente", "lstIngredientes")>
     <InlineData("txtNuevoPaso", "btnAgregarPaso", "btnEliminarPaso", "lstPasos")>

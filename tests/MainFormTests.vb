@@ -125,8 +125,9 @@ Public Class MainFormTests
         Campo(Of NumericUpDown)("txtDificultad").UpButton()
         Campo(Of NumericUpDown)("txtRaciones").UpButton()
         lista.SelectedIndex = 1
-        Assert.Equal(4, Guardadas()(0).dificultad)
-        Assert.Equal(5, Guardadas()(0).raciones)
+        Dim primera = Guardadas()(0)
+        Assert.Equal(4, primera.dificultad)
+        Assert.Equal(5, primera.raciones)
 
         Campo(Of TextBox)("txtNombre").Text = "Tercera"
         Pulsar("btnAnadir")

@@ -30,6 +30,7 @@ namespace LetHimCook
         private Texture2D noodleIngred;
 
         private Texture2D heart;
+        private Texture2D myTexture;
         private bool tomatoCollected = false;
         private bool pepperCollected = false;
         private bool meatCollected = false;
@@ -439,8 +440,9 @@ namespace LetHimCook
         public void Dispose()
         {
             // Unloads everything loaded through this level's ContentManager: textures, fonts,
-            // songs and sounds.
+            // songs and sounds. The box texture was made here, not loaded, so it is disposed apart.
             Content.Unload();
+            if (myTexture != null) myTexture.Dispose();
         }
 
         public void Update(
@@ -628,8 +630,9 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     tomato.show = false;
-                    // This runs on every overlapping frame, even once show is false.
-                    OnTomatoCollected(tomato, this.Player, spriteBatch);
+                    // This runs even once show is false, but only for a tomato not yet collected,
+                    // so its points are added once.
+                    if (!tomato.collected) OnTomatoCollected(tomato, this.Player, spriteBatch);
 
                 }
             }
@@ -654,7 +657,7 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     pepper.show = false;
-                    OnPepperCollected(pepper, this.Player, spriteBatch);
+                    if (!pepper.collected) OnPepperCollected(pepper, this.Player, spriteBatch);
                 }
             }
         }
@@ -678,7 +681,7 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     meat.show = false;
-                    OnMeatCollected(meat, this.Player, spriteBatch);
+                    if (!meat.collected) OnMeatCollected(meat, this.Player, spriteBatch);
                 }
             }
         }
@@ -702,7 +705,7 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     olive.show = false;
-                    OnOliveCollected(olive, this.Player, spriteBatch);
+                    if (!olive.collected) OnOliveCollected(olive, this.Player, spriteBatch);
                 }
             }
         }
@@ -726,7 +729,7 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     dough.show = false;
-                    OnDoughCollected(dough, this.Player, spriteBatch);
+                    if (!dough.collected) OnDoughCollected(dough, this.Player, spriteBatch);
                 }
             }
         }
@@ -750,7 +753,7 @@ namespace LetHimCook
                         itemCollected.Play();
                     }
                     noodle.show = false;
-                    OnNoodleCollected(noodle, this.Player, spriteBatch);
+                    if (!noodle.collected) OnNoodleCollected(noodle, this.Player, spriteBatch);
                 }
             }
         }
@@ -1046,10 +1049,14 @@ namespace LetHimCook
                         stair.Draw(gameTime, spriteBatch);
 
 
-                    // A 1×1 texture is stretched over each rectangle. Its texel is multiplied by
-                    // the SandyBrown tint, so the boxes come out darker than SandyBrown.
-                    Texture2D myTexture = new Texture2D(spriteBatch.GraphicsDevice, 1, 1);
-                    myTexture.SetData(new[] { Color.DarkSlateGray });
+                    // A 1×1 texture, made on the first draw and kept, is stretched over each
+                    // rectangle. Its texel is multiplied by the SandyBrown tint, so the boxes come
+                    // out darker than SandyBrown.
+                    if (myTexture == null)
+                    {
+                        myTexture = new Texture2D(spriteBatch.GraphicsDevice, 1, 1);
+                        myTexture.SetData(new[] { Color.DarkSlateGray });
+                    }
 
                     if (levelIndex == 0)
                     {
@@ -1262,9 +1269,9 @@ namespace LetHimCook
                         if (game.livesCounter > 0) hurt.Play();
                         // Player Dies
                         player.Reset(start);
-                        // The reset to the start comes first and the decrement follows. The count
-                        // is taken from Game1, so it carries across levels.
-                        game.livesCounter = game.livesCounter - 1;
+                        // The reset to the start comes first and the decrement follows, stopping at
+                        // zero. The count is taken from Game1, so it carries across levels.
+                        game.livesCounter = Math.Max(0, game.livesCounter - 1);
 
                         if (!(game.livesCounter > 0))
                         {
@@ -1321,7 +1328,7 @@ namespace LetHimCook
                         if (game.livesCounter > 0) hurt.Play();
                         // Player Dies
                         player.Reset(start);
-                        game.livesCounter = game.livesCounter - 1;
+                        game.livesCounter = Math.Max(0, game.livesCounter - 1);
 
                         if (!(game.livesCounter > 0))
                         {

@@ -48,6 +48,8 @@ Public Class MainForm
         If recetaSeleccionadaAnterior >= 0 AndAlso recetaSeleccionadaAnterior < recetas.Count Then
             Dim recetaAnterior = recetas(recetaSeleccionadaAnterior)
             recetaAnterior.nombre = txtNombre.Text
+            ' The list shows the new name too, so deleting by name still finds this recipe.
+            lstRecetas.Items(recetaSeleccionadaAnterior) = txtNombre.Text
             recetaAnterior.tiempo = txtTiempo.Text
             recetaAnterior.dificultad = txtDificultad.Text
             recetaAnterior.raciones = txtRaciones.Text
@@ -80,8 +82,7 @@ Public Class MainForm
 
             ' Actualizar el índice de receta seleccionada actual
             recetaSeleccionadaAnterior = indice
-            ' Saving here persists the write-back above. It is the point where ingredient and step
-            ' list edits reach the file.
+            ' Saving here persists the write-back above.
             GuardarRecetas(rutaJson, recetas)
         End If
     End Sub
@@ -93,8 +94,8 @@ Public Class MainForm
             lstIngredientes.Items.Add(nuevo)
             txtNuevoIngrediente.Clear()
         End If
-        ' Ingredient and step edits live only in the list boxes until the selection changes. This
-        ' save writes recetas as last synced.
+        ' The list box is copied into the recipe whose fields are shown, so this save writes the edit.
+        If recetaSeleccionadaAnterior >= 0 Then recetas(recetaSeleccionadaAnterior).ingredientes = lstIngredientes.Items.Cast(Of String).ToList()
         GuardarRecetas(rutaJson, recetas)
     End Sub
 
@@ -102,6 +103,7 @@ Public Class MainForm
         If lstIngredientes.SelectedIndex >= 0 Then
             lstIngredientes.Items.RemoveAt(lstIngredientes.SelectedIndex)
         End If
+        If recetaSeleccionadaAnterior >= 0 Then recetas(recetaSeleccionadaAnterior).ingredientes = lstIngredientes.Items.Cast(Of String).ToList()
         GuardarRecetas(rutaJson, recetas)
     End Sub
 
@@ -111,6 +113,7 @@ Public Class MainForm
             lstPasos.Items.Add(nuevo)
             txtNuevoPaso.Clear()
         End If
+        If recetaSeleccionadaAnterior >= 0 Then recetas(recetaSeleccionadaAnterior).pasos = lstPasos.Items.Cast(Of String).ToList()
         GuardarRecetas(rutaJson, recetas)
     End Sub
 
@@ -118,6 +121,7 @@ Public Class MainForm
         If lstPasos.SelectedIndex >= 0 Then
             lstPasos.Items.RemoveAt(lstPasos.SelectedIndex)
         End If
+        If recetaSeleccionadaAnterior >= 0 Then recetas(recetaSeleccionadaAnterior).pasos = lstPasos.Items.Cast(Of String).ToList()
         GuardarRecetas(rutaJson, recetas)
     End Sub
 
@@ -179,15 +183,15 @@ Public Class MainForm
         End If
 
         Dim nombreRecetaSeleccionada As String = lstRecetas.SelectedItem.ToString()
-        ' The lookup is by name. With duplicate names, the first recipe carrying that name is
-        ' removed.
+        ' The lookup by name finds the recipe to confirm. The one removed is the selected index,
+        ' so with duplicate names the selected recipe goes, not the first.
         Dim recetaAEliminar = recetas.FirstOrDefault(Function(r) r.nombre = nombreRecetaSeleccionada)
 
         If recetaAEliminar IsNot Nothing Then
             Dim resultado = MessageBox.Show($"¿Seguro que quieres eliminar la receta '{recetaAEliminar.nombre}'?", "Confirmar", MessageBoxButtons.YesNo)
 
             If resultado = DialogResult.Yes Then
-                recetas.Remove(recetaAEliminar)
+                recetas.RemoveAt(lstRecetas.SelectedIndex)
                 ' Removal shifts later indices, so the stored index is reset. This stops the next
                 ' selection change from writing fields into a different recipe.
                 recetaSeleccionadaAnterior = -1

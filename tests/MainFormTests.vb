@@ -111,6 +111,7 @@ Public Class MainFormTests
         Campo(Of ListBox)("lstPasos").Items.Add("Freír")
         lista.SelectedIndex = 1
         Assert.Equal("Gazpacho", Campo(Of TextBox)("txtNombre").Text)
+        Assert.Equal({"Tortilla de patatas", "Gazpacho"}, lista.Items.Cast(Of String)())
         Assert.Equal({"tomate"}, Campo(Of ListBox)("lstIngredientes").Items.Cast(Of String)())
         Dim primera = Guardadas()(0)
         Assert.Equal("Tortilla de patatas", primera.nombre)
@@ -137,10 +138,12 @@ Public Class MainFormTests
     End Sub
 
     <Theory>
-    <InlineData("txtNuevoIngrediente", "btnAgregarIngrediente", "btnEliminarIngrediente", "lstIngredientes")>
-    <InlineData("txtNuevoPaso", "btnAgregarPaso", "btnEliminarPaso", "lstPasos")>
-    Public Sub AnadeElementosRecortadosIgnoraLosVaciosYEliminaElSeleccionado(texto As String, anadir As String, eliminar As String, lista As String)
-        Abrir()
+    <InlineData("txtNuevoIngrediente", "btnAgregarIngrediente", "btnEliminarIngrediente", "lstIngredientes", "ingredientes")>
+    <InlineData("txtNuevoPaso", "btnAgregarPaso", "btnEliminarPaso", "lstPasos", "pasos")>
+    Public Sub AnadeElementosRecortadosIgnoraLosVaciosYEliminaElSeleccionado(texto As String, anadir As String, eliminar As String, lista As String, propiedad As String)
+        Abrir(New Receta With {.nombre = "Tortilla", .ingredientes = New List(Of String), .pasos = New List(Of String)})
+        Campo(Of ListBox)("lstRecetas").SelectedIndex = 0
+        Dim guardados = Function() GetType(Receta).GetProperty(propiedad).GetValue(Guardadas()(0))
         Dim nuevo = Campo(Of TextBox)(texto)
         Dim elementos = Campo(Of ListBox)(lista)
         nuevo.Text = "  huevos  "
@@ -150,11 +153,13 @@ Public Class MainFormTests
         nuevo.Text = "patatas"
         Pulsar(anadir)
         Assert.Equal({"huevos", "patatas"}, elementos.Items.Cast(Of String)())
+        Assert.Equal({"huevos", "patatas"}, guardados())
         Assert.Equal("", nuevo.Text)
 
         elementos.SelectedIndex = 0
         Pulsar(eliminar)
         Assert.Equal({"patatas"}, elementos.Items.Cast(Of String)())
+        Assert.Equal({"patatas"}, guardados())
     End Sub
 
     <Fact>

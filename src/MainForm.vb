@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Text
 Imports System.Text.Json
-Imports LetHimCook
 
 Namespace LetHimCook
 Public Class MainForm
@@ -211,7 +210,7 @@ Public Class MainForm
         Try
             Dim opciones As New JsonSerializerOptions With {.WriteIndented = True}
             Dim json As String = JsonSerializer.Serialize(recetas, opciones)
-            System.IO.File.WriteAllText(rutaArchivo, json)
+            File.WriteAllText(rutaArchivo, json)
         Catch ex As Exception
             MessageBox.Show("Error al guardar las recetas: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
